@@ -6,7 +6,6 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports SendIndividually.SendIndividuallyShared
 Imports System.Xml
 Imports System.IO
-Imports System.String
 Imports System.Double
 Imports System.Text
 Imports System.ComponentModel
