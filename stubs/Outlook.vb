@@ -21,7 +21,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
         Public ReadOnly Property Name As String
         Public ReadOnly Property StoreID As String = Guid.NewGuid().ToString("N")
-        Public Property CurrentUser As AddressEntry
+        Public Property CurrentUser As New AddressEntry
         Public Property Application As Application
         Public ReadOnly Property Accounts As New List(Of Account)
         Public ReadOnly Property AddressBook As New List(Of AddressEntry)

@@ -409,7 +409,7 @@ ErrorHandler:
 
             'now get the position of the next substitution section
             lineNo = 16
-            counter = (Len(preText) + Len(mySubstitutionText))
+            counter = (Len(preText) + Len(mySubstitutionText)) + 1
             startPos = MyInStr(counter, myText, "[Substitute", CompareMethod.Text)
         Loop
         Return myText
