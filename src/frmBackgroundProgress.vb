@@ -21,8 +21,8 @@ Public Class frmBackgroundProgress
             WriteToLog("OutlookMessage", "Resuming cmd from Outlook")
             ' This goes through the Resume handler, so if the worker is still busy, RunWorkerAsync
             ' throws and the error box is shown.
-            cmdResume_Click(cmdResume, New System.EventArgs())
             Show()
+            cmdResume_Click(cmdResume, New System.EventArgs())
         ElseIf internalCommand = 4 Then
             WriteToLog("OutlookMessage", "Halt cmd from Outlook")
             cmdCancel_Click(cmdCancel, New System.EventArgs())

@@ -1,0 +1,84 @@
+''' <summary>
+''' One campaign as the engine and the compose side leave it: a fresh "Outlook" profile, the data file and
+''' template in a folder of their own, the queued settings, and the start class created with this engine.
+''' </summary>
+Friend Class CampaignRun
+    Implements ElnetoInterfaceEngine.IEngineAPI
+
+    Friend Const Title As String = "ElnetoSoftware - Outlook"
+    Friend ReadOnly Folder As String = Path.Combine(TestEnv.AppData, "run-" & Guid.NewGuid().ToString("N"))
+    Friend ReadOnly Profile As New Outlook.Profile("Outlook", Folder)
+    Friend ReadOnly AddIn As CAddIn
+    Public ReadOnly Property olApp As Outlook.Application Implements ElnetoInterfaceEngine.IEngineAPI.olApp
+
+    ''' <summary>recipients: the Recipient elements; settings: name/value pairs saved under the title.</summary>
+    Friend Sub New(ByVal template As String, ByVal recipients As String, ParamArray settings As String())
+        Profile.CurrentUser = New Outlook.AddressEntry With {.Name = "Pat", .Address = "pat@example.com", .SMTPAddress = "pat@example.com"}
+        Profile.Accounts.Add(New Outlook.Account("Other", "other@example.com"))
+        Profile.Accounts.Add(New Outlook.Account("Sales", "sales@example.com"))
+        olApp = New Outlook.Application(Profile)
+        File.WriteAllText(Path.Combine(Folder, "Campaign.oft"), template)
+        File.WriteAllText(Path.Combine(Folder, "Campaign.xml"), "<Campaign MessageClass=""IPM.Note"" InternetCodepage=""65001"">" &
+            "<From>sales@example.com</From><BCC>boss@example.com</BCC><Recipients>" & recipients & "</Recipients></Campaign>")
+        Try
+            DeleteSetting(Title)
+        Catch ex As ArgumentException
+        End Try
+        SaveSetting(Title, "ElnetoSoftware", "AppDataFolder", Folder & Path.DirectorySeparatorChar)
+        SaveSetting(Title, "SendIndividually", "DataFilePath", Path.Combine(Folder, "Campaign.xml"))
+        SaveSetting(Title, "SendIndividually", "RecipientIndex", "0")
+        SaveSetting(Title, "SendIndividually", "SendState", "Sending")
+        For i As Integer = 0 To settings.Length - 1 Step 2
+            SaveSetting(Title, "SendIndividually", settings(i), settings(i + 1))
+        Next
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
+        ThreadWork.m_state = Nothing
+        AddIn = New CAddIn(Me)
+    End Sub
+
+    Friend Shared Function Recipient(ByVal address As String, ByVal firstName As String) As String
+        Return "<Recipient address=""" & address & """><Field name=""First Name"">" & firstName & "</Field></Recipient>"
+    End Function
+
+    Friend ReadOnly Property State As String
+        Get
+            Return GetSetting(Title, "SendIndividually", "SendState", "")
+        End Get
+    End Property
+
+    Friend ReadOnly Property Window As frmBackgroundProgress
+        Get
+            Return Application.OpenForms.OfType(Of frmBackgroundProgress)().FirstOrDefault()
+        End Get
+    End Property
+
+    ''' <summary>The messages in a folder of the profile, oldest first.</summary>
+    Friend Function Messages(ByVal folderName As String) As String()
+        Dim files As String() = Directory.GetFiles(Profile.Folder(folderName).FolderPath)
+        Array.Sort(files)
+        Return Array.ConvertAll(files, Function(f) File.ReadAllText(f))
+    End Function
+
+    Friend Function Report() As String
+        Return File.ReadAllText(Path.Combine(Folder, "Offer for [Substitute First Name, Default Friend].txt"))
+    End Function
+
+    ''' <summary>Pumps the window's messages until the condition holds; False after the given seconds.</summary>
+    Friend Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 20) As Boolean
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Do Until condition()
+            If watch.Elapsed.TotalSeconds > seconds Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>Closes what the run left open.</summary>
+    Friend Sub Finish()
+        SaveSetting(Title, "SendIndividually", "SendState", "Cancelled")
+        WaitFor(Function() ThreadWork.m_backgroundProcessCopy Is Nothing OrElse Not ThreadWork.m_backgroundProcessCopy.IsBusy, 30)
+        Window?.Close()
+        ThreadWork.m_state = Nothing
+    End Sub
+End Class
