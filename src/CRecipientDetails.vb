@@ -360,11 +360,7 @@ L0:
             Else
                 result = page.Substring(0, pos - 1)
                 Try
-                    If page.Substring(pos + 1, 1) = vbLf Then
-                        pos += 2
-                    Else
-                        pos += 1
-                    End If
+                    If page.Substring(pos - 1, 2) = vbCrLf Then pos += 1
                 Catch
                 End Try
 

@@ -143,7 +143,7 @@ Namespace Microsoft.Office.Interop.Outlook
         Public ReadOnly Property DefaultItemType As Integer
         Public ReadOnly Property EntryID As String = Guid.NewGuid().ToString("N")
 
-        Friend Sub New(ByVal profile As Profile, ByVal name As String, ByVal folderPath As String, ByVal defaultItemType As Integer)
+        Public Sub New(ByVal profile As Profile, ByVal name As String, ByVal folderPath As String, ByVal defaultItemType As Integer)
             Me.Profile = profile
             Me.Name = name
             Me.FolderPath = folderPath
