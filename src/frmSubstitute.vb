@@ -27,6 +27,10 @@ Friend Class frmSubstitute
 
         On Error GoTo Error_Renamed
 
+        YSUtil_LoadLanguageStrings(m_langStrings, "SendIndividually")
+
+        SetControlsWithLocalStrings()
+
         Me.Text &= " " & m_substitutionField
 
         ' Count -1 replaces every occurrence, and CompareMethod.Text matches the placeholder
@@ -100,6 +104,7 @@ Error_Renamed:
             m_myReplacement = "[Substitute: " & m_substitutionField & ", Default: """ & cboSubstitution1.Text & """]"
         End If
         m_result = MsgBoxResult.Ok
+        Me.Close()
         Exit Sub
 
 Error_Renamed:
@@ -122,9 +127,6 @@ Error_Renamed:
         On Error GoTo Error_Renamed
 
         YSUtil_SetTheme(Me)
-        YSUtil_LoadLanguageStrings(m_langStrings, "SendIndividually")
-
-        SetControlsWithLocalStrings()
 
         Exit Sub
 

@@ -26,6 +26,11 @@ Friend Class frmSubstituteColumns
     Public Function ShowIt() As String
         On Error GoTo ErrorHandler
 
+        ' Strings must be loaded before SetControlsWithLocalStrings reads m_langStrings.
+        CYSUtil.YSUtil_LoadLanguageStrings(m_langStrings, "SendIndividually")
+
+        SetControlsWithLocalStrings()
+
         Dim sCaption As String
 
         sCaption = Me.Text
@@ -124,10 +129,6 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         CYSUtil.YSUtil_SetTheme(Me)
-        ' Strings must be loaded before SetControlsWithLocalStrings reads m_langStrings.
-        CYSUtil.YSUtil_LoadLanguageStrings(m_langStrings, "SendIndividually")
-
-        SetControlsWithLocalStrings()
 
         Exit Sub
 ErrorHandler:
