@@ -1,7 +1,7 @@
 ' The engine's part, for trying the add-in: it builds the stand-in Outlook profile, hands the add-in its
 ' IEngineAPI, queues the campaign file given on the command line as the add-in's compose side would, sends
-' the command given (1 show, 2 pause, 3 resume, 4 cancel; show by default) and runs until the add-in's
-' windows are closed.
+' the command given as a number (1 show, 2 pause, 3 resume, 4 cancel; show by default) and runs until the
+' add-in's windows are closed.
 Module Program
 
     Private Class Engine
@@ -35,12 +35,17 @@ Module Program
         details.Load(recipient, session, profile.Application)
         Console.WriteLine("CRecipientDetails: " & details.FirstName & " | " & details.LastName & " | " & details.CompanyName & " | " & details.Title & " | " & details.FullName)
 
-        If args.Length > 0 Then
-            SaveSetting(YSUtil_GetAppTitle(), "SendIndividually", "DataFilePath", Path.GetFullPath(args(0)))
-            SaveSetting(YSUtil_GetAppTitle(), "SendIndividually", "RecipientIndex", "0")
-            SaveSetting(YSUtil_GetAppTitle(), "SendIndividually", "SendState", "Sending")
-        End If
-        addIn.Command(If(args.Length > 1, CInt(args(1)), SendIndividually.SendIndividuallyShared.m_cmdInternalShow))
+        Dim command As Integer = SendIndividually.SendIndividuallyShared.m_cmdInternalShow
+        For Each argument As String In args
+            If IsNumeric(argument) Then
+                command = CInt(argument)
+            Else
+                SaveSetting(YSUtil_GetAppTitle(), "SendIndividually", "DataFilePath", Path.GetFullPath(argument))
+                SaveSetting(YSUtil_GetAppTitle(), "SendIndividually", "RecipientIndex", "0")
+                SaveSetting(YSUtil_GetAppTitle(), "SendIndividually", "SendState", "Sending")
+            End If
+        Next
+        addIn.Command(command)
 
         Dim watch As New Timer With {.Interval = 500}
         AddHandler watch.Tick, Sub() If Application.OpenForms.Count = 0 Then Application.ExitThread()

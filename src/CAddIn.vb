@@ -8,6 +8,8 @@ Public Class CAddIn
 
     Public Sub New(ByVal engine As ElnetoInterfaceEngine.IEngineAPI)
         SendIndividuallyShared.m_engine = engine
+        ' The commands save the state under this title before any campaign has loaded.
+        ThreadWork.m_appTitle = ElnetoShared.YSUtil_GetAppTitle()
     End Sub
 
     ''' <summary>

@@ -203,4 +203,21 @@ Public Class SendTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub EngineCommands_ReachAnAddInThatShowedNoWindowYet()
+        Dim run As New CampaignRun(Template, Three, "EmailWhenFinished", "0")
+        ThreadWork.m_appTitle = Nothing
+        Dim addIn As New CAddIn(run)
+        Try
+            addIn.Command(m_cmdInternalPause)
+            Assert.Equal("Suspended", run.State)
+            Assert.Null(run.Window)
+            addIn.Command(m_cmdInternalResume)
+            Assert.True(run.WaitFor(Function() run.State = "Completed" AndAlso run.Window.Text = "Complete"))
+            AssertEachSentOnce(run.Messages("Outbox"))
+        Finally
+            run.Finish()
+        End Try
+    End Sub
+
 End Class
