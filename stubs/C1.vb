@@ -3,8 +3,6 @@
 
 Namespace C1.Win.C1Input
     Public Enum VisualStyle
-        Custom
-        System
         Office2007Blue
     End Enum
 

@@ -3,7 +3,7 @@
 ''' template in a folder of their own, the queued settings, and the start class created with this engine.
 ''' </summary>
 Friend Class CampaignRun
-    Implements ElnetoInterfaceEngine.IEngineAPI
+    Implements ElnetoInterfaceEngine.IEngineAPI, IDisposable
 
     Friend Const Title As String = "ElnetoSoftware - Outlook"
     Friend ReadOnly Folder As String = Path.Combine(TestEnv.AppData, "run-" & Guid.NewGuid().ToString("N"))
@@ -31,6 +31,7 @@ Friend Class CampaignRun
         For i As Integer = 0 To settings.Length - 1 Step 2
             SaveSetting(Title, "SendIndividually", settings(i), settings(i + 1))
         Next
+        File.Delete(TestEnv.LogPath)
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
         ThreadWork.m_state = Nothing
         AddIn = New CAddIn(Me)
@@ -45,6 +46,26 @@ Friend Class CampaignRun
             Return GetSetting(Title, "SendIndividually", "SendState", "")
         End Get
     End Property
+
+    ''' <summary>The saved RecipientIndex.</summary>
+    Friend ReadOnly Property Index As String
+        Get
+            Return GetSetting(Title, "SendIndividually", "RecipientIndex", "")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Waits until the worker has begun its pause after the first send. Mono's settings (files under
+    ''' ~/.mono/registry) are not safe for two threads at once: a value written or read while the other thread
+    ''' opens the same key can be lost. So while a worker runs, the tests read settings and click only in these
+    ''' pauses, or wait on what the window and the files show.
+    ''' </summary>
+    Friend Function WaitForPause() As Boolean
+        Dim found As Boolean = WaitFor(Function() File.Exists(TestEnv.LogPath) AndAlso
+            File.ReadAllText(TestEnv.LogPath).Split({"BackgroundSend.Timer" & vbTab & "Delaying"}, StringSplitOptions.None).Length > 1)
+        Threading.Thread.Sleep(100)
+        Return found
+    End Function
 
     Friend ReadOnly Property Window As frmBackgroundProgress
         Get
@@ -75,9 +96,9 @@ Friend Class CampaignRun
     End Function
 
     ''' <summary>Closes what the run left open.</summary>
-    Friend Sub Finish()
-        SaveSetting(Title, "SendIndividually", "SendState", "Cancelled")
+    Public Sub Dispose() Implements IDisposable.Dispose
         WaitFor(Function() ThreadWork.m_backgroundProcessCopy Is Nothing OrElse Not ThreadWork.m_backgroundProcessCopy.IsBusy, 30)
+        SaveSetting(Title, "SendIndividually", "SendState", "Cancelled")
         Window?.Close()
         ThreadWork.m_state = Nothing
     End Sub

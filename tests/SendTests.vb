@@ -15,9 +15,8 @@ Public Class SendTests
 
     <Fact>
     Public Sub ShowCommand_SendsEachRecipientItsOwnCopy()
-        Dim run As New CampaignRun(Template, CampaignRun.Recipient("ann@example.com", "Ann") & CampaignRun.Recipient("bob@example.com", "") &
+        Using run As New CampaignRun(Template, CampaignRun.Recipient("ann@example.com", "Ann") & CampaignRun.Recipient("bob@example.com", "") &
             CampaignRun.Recipient(" ", "Nobody") & CampaignRun.Recipient("cy@example.com", "Cy"))
-        Try
             Dim progress As New List(Of String)
             run.AddIn.Command(m_cmdInternalShow)
             Assert.True(run.WaitFor(Function()
@@ -46,41 +45,35 @@ Public Class SendTests
             Assert.Contains("*** Starting New Campaign ***", report)
             Assert.Contains("Successfully sent to bob@example.com", report)
             Assert.Contains("Finished at", report)
-        Finally
-            run.Finish()
-        End Try
+        End Using
     End Sub
 
     <Theory>
     <InlineData("HTML", "<p>Dear <b>[Substitute: First Name, Default: &quot;Friend&quot;]</b></p>", "<p>Dear <b>Ann</b></p>")>
     <InlineData("RichText", "{\rtf1 Dear [Substitute: First Name, Default: ""Friend""]\par}", "{\rtf1 Dear Ann\par}")>
     Public Sub ShowCommand_ReplacesTheFieldsOfHtmlAndRtfBodies(ByVal format As String, ByVal body As String, ByVal expected As String)
-        Dim run As New CampaignRun("Subject: Hello" & vbLf & "BodyFormat: " & format & vbLf & vbLf & body,
+        Using run As New CampaignRun("Subject: Hello" & vbLf & "BodyFormat: " & format & vbLf & vbLf & body,
                                    CampaignRun.Recipient("ann@example.com", "Ann"), "EmailWhenFinished", "0")
-        Try
             run.AddIn.Command(m_cmdInternalShow)
-            Assert.True(run.WaitFor(Function() run.State = "Completed" AndAlso run.Window.Text = "Complete"))
+            Assert.True(run.WaitFor(Function() run.Window.Text = "Complete"))
             Dim message As String = run.Messages("Outbox").Single()
             Assert.Contains("BodyFormat: " & format, message)
             Assert.EndsWith(expected, message)
-        Finally
-            run.Finish()
-        End Try
+        End Using
     End Sub
 
     <Fact>
     Public Sub ShowCommand_AttachesFilesAndSkipsDoNotSend()
-        Dim run As New CampaignRun("Subject: Offer for [Substitute: First Name, Default: ""Friend""]" & vbLf & "BodyFormat: Plain" & vbLf & vbLf &
+        Using run As New CampaignRun("Subject: Offer for [Substitute: First Name, Default: ""Friend""]" & vbLf & "BodyFormat: Plain" & vbLf & vbLf &
             "Dear [Substitute: First Name, Default: ""Do not send""].[Substitute: Price List, Default: """"]",
             "<Recipient address=""ann@example.com""><Field name=""First Name"">Ann</Field><Field name=""Price List"">PRICES</Field></Recipient>" &
             CampaignRun.Recipient("bob@example.com", "") & CampaignRun.Recipient("cy@example.com", "Cy"),
             "EmailWhenFinished", "0", "DeleteSentItems", "1")
-        Dim priceList As String = Path.Combine(run.Folder, "prices.txt")
-        File.WriteAllText(priceList, "12345")
-        File.WriteAllText(Path.Combine(run.Folder, "Campaign.xml"), File.ReadAllText(Path.Combine(run.Folder, "Campaign.xml")).Replace("PRICES", priceList))
-        Try
+            Dim priceList As String = Path.Combine(run.Folder, "prices.txt")
+            File.WriteAllText(priceList, "12345")
+            File.WriteAllText(Path.Combine(run.Folder, "Campaign.xml"), File.ReadAllText(Path.Combine(run.Folder, "Campaign.xml")).Replace("PRICES", priceList))
             run.AddIn.Command(m_cmdInternalShow)
-            Assert.True(run.WaitFor(Function() run.State = "Completed" AndAlso run.Window.Text = "Complete"))
+            Assert.True(run.WaitFor(Function() run.Window.Text = "Complete"))
             Dim sent As String() = run.Messages("Outbox")
             Assert.Equal(2, sent.Length)
             Assert.Contains("Attachments: prices.txt (5 bytes)", sent(0))
@@ -89,16 +82,13 @@ Public Class SendTests
             Assert.Contains("To: cy@example.com", sent(1))
             Assert.Contains("Skipped bob@example.com due to missing field", run.Report())
             Assert.Contains("Failed to send to bob@example.com", run.Report())
-        Finally
-            run.Finish()
-        End Try
+        End Using
     End Sub
 
     <Fact>
     Public Sub ShowCommand_FollowsTheDelayAndSendReceiveSettings()
-        Dim run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1",
+        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1",
                                    "PerformSendReceiveWanted", "1", "PerformSendReceive", "2", "ReportWanted", "0")
-        Try
             Dim watch As Stopwatch = Stopwatch.StartNew()
             run.AddIn.Command(m_cmdInternalShow)
             Assert.True(run.WaitFor(Function() run.Window.Text = "Complete"))
@@ -106,18 +96,15 @@ Public Class SendTests
             Assert.Equal(2, run.Messages("Sent Items").Length)
             Assert.Single(run.Messages("Outbox"))
             Assert.False(File.Exists(Path.Combine(run.Folder, "Offer for [Substitute First Name, Default Friend].txt")))
-        Finally
-            run.Finish()
-        End Try
+        End Using
     End Sub
 
     <Theory>
     <InlineData("Campaign.xml")>
     <InlineData("Campaign.oft")>
     Public Sub ShowCommand_EndsTheLoadWithTheErrorOfAMissingFile(ByVal missing As String)
-        Dim run As New CampaignRun(Template, Three)
-        File.Delete(Path.Combine(run.Folder, missing))
-        Try
+        Using run As New CampaignRun(Template, Three)
+            File.Delete(Path.Combine(run.Folder, missing))
             Using closer As New MessageBoxCloser
                 run.AddIn.Command(m_cmdInternalShow)
                 Assert.Single(closer.Captions)
@@ -125,38 +112,32 @@ Public Class SendTests
             Assert.Contains(Path.Combine(run.Folder, missing), TestEnv.LogText())
             Assert.Null(ThreadWork.m_state)
             Assert.Empty(run.Messages("Outbox"))
-        Finally
-            run.Finish()
-        End Try
+        End Using
     End Sub
 
     <Fact>
     Public Sub PauseAndResume_SendEachRecipientOnce()
-        Dim run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1")
-        Try
+        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1")
             run.AddIn.Command(m_cmdInternalShow)
-            Assert.True(run.WaitFor(Function() run.Messages("Outbox").Length = 1))
+            Assert.True(run.WaitForPause())
             run.Window.cmdPause.PerformClick()
             Assert.True(run.WaitFor(Function() run.Window.lblProgressValue.Text = "Paused..."))
             Assert.Equal("Paused", run.State)
-            Assert.Equal("1", GetSetting(CampaignRun.Title, "SendIndividually", "RecipientIndex"))
+            Assert.Equal("1", run.Index)
             Assert.Single(run.Messages("Outbox"))
 
             run.Window.cmdResume.PerformClick()
-            Assert.True(run.WaitFor(Function() run.State = "Completed" AndAlso run.Window.Text = "Complete"))
+            Assert.True(run.WaitFor(Function() run.Window.Text = "Complete"))
             AssertEachSentOnce(run.Messages("Outbox"))
-        Finally
-            run.Finish()
-        End Try
+        End Using
     End Sub
 
     <Fact>
     Public Sub OKHidesARunningCampaignAndCancelStopsIt()
-        Dim run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1")
-        Try
+        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1")
             run.AddIn.Command(m_cmdInternalShow)
             Dim window As frmBackgroundProgress = run.Window
-            Assert.True(run.WaitFor(Function() run.Messages("Outbox").Length = 1))
+            Assert.True(run.WaitForPause())
             window.cmdOK.PerformClick()
             Assert.False(window.Visible)
             window.Show()
@@ -168,21 +149,18 @@ Public Class SendTests
             window.cmdCancel.PerformClick()
             Assert.True(run.WaitFor(Function() Not window.cmdCancel.Enabled))
             Assert.Equal("Cancelled", run.State)
-            Assert.True(CInt(GetSetting(CampaignRun.Title, "SendIndividually", "RecipientIndex")) <= 0)
+            Assert.True(CInt(run.Index) <= 0)
             Assert.True(run.Messages("Outbox").Length < 3)
             window.cmdOK.PerformClick()
             Assert.True(window.IsDisposed)
-        Finally
-            run.Finish()
-        End Try
+        End Using
     End Sub
 
     <Fact>
     Public Sub EngineCommands_SuspendResumeAndCancel()
-        Dim run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1")
-        Try
+        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1")
             run.AddIn.Command(m_cmdInternalShow)
-            Assert.True(run.WaitFor(Function() run.Messages("Outbox").Length = 1))
+            Assert.True(run.WaitForPause())
             run.AddIn.Command(m_cmdInternalPause)
             Assert.Equal("Suspended", run.State)
             Assert.True(run.WaitFor(Function() Not ThreadWork.m_backgroundProcessCopy.IsBusy))
@@ -192,32 +170,27 @@ Public Class SendTests
             run.Window.Close()
             Assert.Null(run.Window)
             run.AddIn.Command(m_cmdInternalResume)
-            Assert.True(run.WaitFor(Function() run.State = "Completed" AndAlso run.Window.Text = "Complete"))
+            Assert.True(run.WaitFor(Function() run.Window.Text = "Complete"))
             AssertEachSentOnce(run.Messages("Outbox"))
 
             run.AddIn.Command(m_cmdInternalHalt)
             Assert.Equal("Cancelled", run.State)
-            Assert.Equal("-1", GetSetting(CampaignRun.Title, "SendIndividually", "RecipientIndex"))
-        Finally
-            run.Finish()
-        End Try
+            Assert.Equal("-1", run.Index)
+        End Using
     End Sub
 
     <Fact>
     Public Sub EngineCommands_ReachAnAddInThatShowedNoWindowYet()
-        Dim run As New CampaignRun(Template, Three, "EmailWhenFinished", "0")
-        ThreadWork.m_appTitle = Nothing
-        Dim addIn As New CAddIn(run)
-        Try
+        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0")
+            ThreadWork.m_appTitle = Nothing
+            Dim addIn As New CAddIn(run)
             addIn.Command(m_cmdInternalPause)
             Assert.Equal("Suspended", run.State)
             Assert.Null(run.Window)
             addIn.Command(m_cmdInternalResume)
-            Assert.True(run.WaitFor(Function() run.State = "Completed" AndAlso run.Window.Text = "Complete"))
+            Assert.True(run.WaitFor(Function() run.Window.Text = "Complete"))
             AssertEachSentOnce(run.Messages("Outbox"))
-        Finally
-            run.Finish()
-        End Try
+        End Using
     End Sub
 
 End Class

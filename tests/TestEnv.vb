@@ -11,9 +11,14 @@ Friend Module TestEnv
         End Get
     End Property
 
+    Friend ReadOnly Property LogPath As String
+        Get
+            Return AppData & "ElnetoSoftware.log"
+        End Get
+    End Property
+
     Friend Function LogText() As String
-        Dim logPath As String = AppData & "ElnetoSoftware.log"
-        Return If(File.Exists(logPath), File.ReadAllText(logPath), "")
+        Return If(File.Exists(LogPath), File.ReadAllText(LogPath), "")
     End Function
 End Module
 
