@@ -61,9 +61,8 @@ Friend Class CampaignRun
     ''' pauses, or wait on what the window and the files show.
     ''' </summary>
     Friend Function WaitForPause() As Boolean
-        Dim found As Boolean = WaitFor(Function() File.Exists(TestEnv.LogPath) AndAlso
-            File.ReadAllText(TestEnv.LogPath).Split({"BackgroundSend.Timer" & vbTab & "Delaying"}, StringSplitOptions.None).Length > 1)
-        Threading.Thread.Sleep(100)
+        Dim found As Boolean = WaitFor(Function() TestEnv.LogText().Contains("BackgroundSend.Timer" & vbTab & "Delaying"))
+        Threading.Thread.Sleep(300)
         Return found
     End Function
 

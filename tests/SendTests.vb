@@ -117,7 +117,7 @@ Public Class SendTests
 
     <Fact>
     Public Sub PauseAndResume_SendEachRecipientOnce()
-        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1")
+        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "2")
             run.AddIn.Command(m_cmdInternalShow)
             Assert.True(run.WaitForPause())
             run.Window.cmdPause.PerformClick()
@@ -134,7 +134,7 @@ Public Class SendTests
 
     <Fact>
     Public Sub OKHidesARunningCampaignAndCancelStopsIt()
-        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1")
+        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "2")
             run.AddIn.Command(m_cmdInternalShow)
             Dim window As frmBackgroundProgress = run.Window
             Assert.True(run.WaitForPause())
@@ -158,7 +158,7 @@ Public Class SendTests
 
     <Fact>
     Public Sub EngineCommands_SuspendResumeAndCancel()
-        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "1")
+        Using run As New CampaignRun(Template, Three, "EmailWhenFinished", "0", "SendMessageEveryNSeconds", "2")
             run.AddIn.Command(m_cmdInternalShow)
             Assert.True(run.WaitForPause())
             run.AddIn.Command(m_cmdInternalPause)

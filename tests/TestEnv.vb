@@ -17,8 +17,15 @@ Friend Module TestEnv
         End Get
     End Property
 
+    ''' <summary>
+    ''' Read with write shared: Mono enforces file sharing, and the worker's log appends would fail (an error
+    ''' box on the worker's thread) while a plain read holds the file.
+    ''' </summary>
     Friend Function LogText() As String
-        Return If(File.Exists(LogPath), File.ReadAllText(LogPath), "")
+        If Not File.Exists(LogPath) Then Return ""
+        Using reader As New StreamReader(New FileStream(LogPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            Return reader.ReadToEnd()
+        End Using
     End Function
 End Module
 
