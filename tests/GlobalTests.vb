@@ -18,6 +18,7 @@ Public Class GlobalTests
         Dim text As String = "[Substitute: First Name, Default: ""Friend""] of [Substitute: Company Name, Default: &#8220;your firm&#8221;] " &
             "and [Substitute: Title, Default: &quot;Sir&quot;][Substitute: Last Name, Default: """"]."
         Assert.Equal("Friend of your firm and Sir.", MyReplace(text, Fields("<Field name=""First Name""></Field>"), False))
+        Assert.Equal("blank", MyReplace("[Substitute: Empty, Default: " & ChrW(8220) & "blank" & ChrW(8221) & "]", Fields("<Field name=""Empty""></Field>"), False))
     End Sub
 
     <Fact>

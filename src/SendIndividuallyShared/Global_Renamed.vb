@@ -231,6 +231,7 @@ ErrorHandler:
             defaultText = Replace(defaultText, "&#8221;", """")
             defaultText = Replace(defaultText, "&quot;", """")
             defaultText = Replace(defaultText, ChrW(8220), """")
+            defaultText = Replace(defaultText, ChrW(8221), """")
 
             WriteToLog(
                 NameOf(MyReplace),
