@@ -95,17 +95,17 @@ Friend Class CAddressEntry
         Set(ByVal value As String)
 
             m_address = Trim(value)
-            If Left(m_name, 1) = Chr(34) Then
-                m_name = Mid(m_name, 2, (Len(m_name) - 1))
+            If Left(m_address, 1) = Chr(34) Then
+                m_address = Mid(m_address, 2, (Len(m_address) - 1))
             End If
-            If Right(m_name, 1) = Chr(34) Then
-                m_name = Mid(m_name, 1, Len(m_name) - 1)
+            If Right(m_address, 1) = Chr(34) Then
+                m_address = Mid(m_address, 1, Len(m_address) - 1)
             End If
-            If Left(m_name, 1) = "'" Then
-                m_name = Mid(m_name, 2, (Len(m_name) - 1))
+            If Left(m_address, 1) = "'" Then
+                m_address = Mid(m_address, 2, (Len(m_address) - 1))
             End If
-            If Right(m_name, 1) = "'" Then
-                m_name = Mid(m_name, 1, Len(m_name) - 1)
+            If Right(m_address, 1) = "'" Then
+                m_address = Mid(m_address, 1, Len(m_address) - 1)
             End If
         End Set
 

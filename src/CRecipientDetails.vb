@@ -71,7 +71,7 @@ Public Class CRecipientDetails
 
             m_name = DLMember.Name
         Else
-            m_SMTPAddress = DLMember.Address
+            m_SMTPAddress = DLMember.SMTPAddress
 
             contact = Nothing
         End If
@@ -236,8 +236,8 @@ L0:
                 tmpRDOFolder = Nothing
             End If
         Else
-            ' this processing occurs when the SendIndividually() method is run
-            FindContact = FindContactInFolder(SMTPAddress, myRDOSession, tmpRDOFolder)
+            ' this processing occurs when the SendIndividually() method is run: only the default Contacts folder is searched
+            FindContact = FindContactInFolder(SMTPAddress, myRDOSession, myRDOSession.GetDefaultFolder(rdoDefaultFolders.olFolderContacts))
 
         End If
         Exit Function

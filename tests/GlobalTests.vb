@@ -14,6 +14,13 @@ Public Class GlobalTests
     End Sub
 
     <Fact>
+    Public Sub MyReplace_TakesTheWordSubstituteOutsideBracketsForText()
+        Dim ann As XmlNodeList = Fields("<Field name=""First Name"">Ann</Field>")
+        Assert.Equal("Substitute for Ann.", MyReplace("Substitute for [Substitute: First Name, Default: ""Friend""].", ann, True))
+        Assert.Equal("Please [note] substitute: Ann.", MyReplace("Please [note] substitute: [Substitute: First Name, Default: ""Friend""].", ann, True))
+    End Sub
+
+    <Fact>
     Public Sub MyReplace_UsesTheDefaultWhenTheFieldIsMissingOrEmpty()
         Dim text As String = "[Substitute: First Name, Default: ""Friend""] of [Substitute: Company Name, Default: &#8220;your firm&#8221;] " &
             "and [Substitute: Title, Default: &quot;Sir&quot;][Substitute: Last Name, Default: """"]."
@@ -82,6 +89,8 @@ Public Class GlobalTests
         Assert.Equal("Bob (Sales)", entry.Name)
         entry.Name = "'""Cy""'"
         Assert.Equal("""Cy""", entry.Name)
+        entry.Address = """cy@example.com"""
+        Assert.Equal({"""Cy""", "cy@example.com"}, {entry.Name, entry.Address})
     End Sub
 
     <Fact>

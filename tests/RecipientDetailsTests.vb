@@ -57,6 +57,9 @@ Public Class RecipientDetailsTests
         AddContact(m_profile.Folder("Contacts"), "Email1Address", "bob@example.com", "Bob's Garage")
         AddContact(m_profile.Folder("Contacts"), "Email2Address", "ann@example.com", "Lee Bakery")
         AssertDetails(Load("ann@example.com"), "Ann", "Lee", "Lee Bakery", "Owner", "Ann Lee (book)")
+        ' No folder shown: the default Contacts folder alone is searched.
+        m_profile.CurrentFolder = Nothing
+        AssertDetails(Load("ann@example.com"), "Ann", "Lee", "Lee Bakery", "Owner", "Ann Lee (book)")
     End Sub
 
     <Fact>

@@ -429,6 +429,7 @@ errHandler:
 
     Private Function MyInStr(ByRef startPos As Integer, ByRef myText As String, ByRef searchfor As String, ByRef compareType As CompareMethod) As Integer
         Dim firstChar, rest As String
+        Dim restPos As Integer
         MyInStr = 0
 
         'get the first char
@@ -438,16 +439,19 @@ errHandler:
         rest = Right(searchfor, Len(searchfor) - 1)
 
         'now do the search
-        MyInStr = InStr(startPos, myText, rest, compareType)
+        restPos = InStr(startPos, myText, rest, compareType)
 
         'now we have the end
-        If MyInStr > 0 Then
-            'now go back and find the first char
-            MyInStr = InStrRev(myText, firstChar, MyInStr, compareType)
-            If MyInStr < startPos Then
-                MyInStr = 0
+        Do While restPos > 0
+            'now go back and find the first char; only markup may stand between it and the rest,
+            'else the rest is an ordinary word and the search goes on after it
+            MyInStr = InStrRev(myText, firstChar, restPos, compareType)
+            If MyInStr >= startPos AndAlso StripHTML(Mid(myText, MyInStr, restPos - MyInStr)) = firstChar Then
+                Exit Function
             End If
-        End If
+            restPos = InStr(restPos + 1, myText, rest, compareType)
+        Loop
+        MyInStr = 0
     End Function
 
     ' Function name:    StripHTML
