@@ -187,8 +187,8 @@ Friend Class CState
 
     ''' <summary>
     ''' Creates and logs on the session only on the first call. Later calls reuse it and only
-    ''' refresh the app title and Utils. On any failure it shows a message box and returns
-    ''' False.
+    ''' refresh the app title and Utils. On any failure it shows a message box, drops the session
+    ''' and returns False.
     ''' </summary>
     Public Function Initialize() As Boolean
 
@@ -231,6 +231,8 @@ Friend Class CState
 ErrHandler:
         Dim errText As String = "Error occurred at line " & lineNo & ".  Reason: " & Err.Description
         YSUtil_MsgBox(errText, vbOKOnly, My.Application.Info.AssemblyName & ".CState.Initialize")
+        ' A later call creates the session and logs on again.
+        m_myRDOSession = Nothing
         Initialize = False
 
     End Function
@@ -366,6 +368,8 @@ ErrHandler:
 
         Dim myOutlookApp As Outlook.Application = SendIndividuallyShared.Global_Renamed.m_engine.olApp
 
+        ' A template of an earlier load is released before it is replaced.
+        YSUtil_DestroyComObject(m_myOriginalMail)
         ' Throws if no .oft file sits next to the data file.
         m_myOriginalMail = myOutlookApp.CreateItemFromTemplate(templateFilePath)
         WriteToLog("State.Load", "TypeName(m_myOriginalMail): " & OutlookTypeName(m_myOriginalMail))

@@ -433,6 +433,7 @@ ErrorHandler:
 
         YSUtil_MsgBox("Error occurred at line " + CStr(baseLen) + ".  Reason: " + Err.Description, _
            MsgBoxStyle.OkOnly, My.Application.Info.AssemblyName + "." + THIS_FUNC)
+        YSUtil_DestroyComObject(myMailItem)
 
     End Function
 
@@ -643,6 +644,11 @@ ErrorHandler:
 
         MsgBox("Error occurred during reporting.  Reason: " + Err.Description + vbCrLf + "Trying to write to " + myReportFileName, MsgBoxStyle.OkOnly, My.Application.Info.AssemblyName + "." + "SaveReportMessage")
         Err.Clear()
+        ' A failed write leaves the file open: it is closed here, and an error of the close itself is
+        ' ignored, so the next report line can open it again.
+        On Error GoTo -1
+        On Error Resume Next
+        myWorkFile.Close()
 
     End Sub
     Public Function MakeValidFileName(ByVal FileName As String) As String

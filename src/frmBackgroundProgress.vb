@@ -19,8 +19,8 @@ Public Class frmBackgroundProgress
             SaveSetting(m_appTitle, "SendIndividually", "SendState", "Suspended")
         ElseIf internalCommand = 3 Then
             WriteToLog("OutlookMessage", "Resuming cmd from Outlook")
-            ' This goes through the Resume handler, so if the worker is still busy, RunWorkerAsync
-            ' throws and the error box is shown.
+            ' This goes through the Resume handler, so if the worker is still busy, the error box is
+            ' shown.
             Show()
             cmdResume_Click(cmdResume, New System.EventArgs())
         ElseIf internalCommand = 4 Then
@@ -101,6 +101,9 @@ PROC_ERR:
 	Private Sub cmdResume_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdResume.Click
 		On Error GoTo PROC_ERR
 
+        ' A worker still finishing its last recipient cannot run again yet. This raises before the
+        ' state and the buttons change, and the error handler then reports it.
+        If Not m_backgroundProcess Is Nothing AndAlso m_backgroundProcess.IsBusy Then Err.Raise(5, , "The last send has not stopped yet.")
 		SaveSetting(m_appTitle, "SendIndividually", "SendState", "Sending")
 
         lblProgressValue.Text = "Sending"
@@ -117,7 +120,6 @@ PROC_ERR:
             m_backgroundProcess.WorkerReportsProgress = True
             m_backgroundProcess.WorkerSupportsCancellation = True
         End If
-        ' This throws if the worker is already busy, and the error handler then reports it.
         m_backgroundProcess.RunWorkerAsync()
         WriteToLog("cmdResume_Click", "DoWork called")
 
@@ -229,10 +231,10 @@ PROC_ERR:
         Dim UnloadMode As System.Windows.Forms.CloseReason = eventArgs.CloseReason
         Dim bSuppressExit As Boolean = False
 
-        ' While m_state reports Sending, a close becomes a hide, so the worker and state survive.
-        ' This checks m_state, not the saved setting.
+        ' While m_state reports Sending, a close by the user becomes a hide, so the worker and state
+        ' survive. This checks m_state, not the saved setting. Shutdown and application exit close it.
         If Not m_state Is Nothing Then
-            If m_state.SendState = "Sending" Then
+            If m_state.SendState = "Sending" And UnloadMode = System.Windows.Forms.CloseReason.UserClosing Then
                 Me.Hide()
                 Cancel = True
                 bSuppressExit = True
