@@ -101,7 +101,9 @@ Error_Renamed:
             ' "Friend" gives [Substitute: First Name, Default: "Friend"].
             m_myReplacement = "[Substitute: " & m_substitutionField & ", Default: """ & cboSubstitution1.Text & """]"
         Else
-            m_myReplacement = "[Substitute: " & m_substitutionField & ", Default: """ & cboSubstitution1.Text & """]"
+            ' A different second choice follows as the value used when the field that the first names
+            ' cannot be found: [Substitute: First Name, Default: "Company Name", "Friend"].
+            m_myReplacement = "[Substitute: " & m_substitutionField & ", Default: """ & cboSubstitution1.Text & """, """ & cboSubstitution2.Text & """]"
         End If
         m_result = MsgBoxResult.Ok
         Me.Close()

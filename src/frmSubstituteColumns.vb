@@ -107,13 +107,14 @@ ErrorHandler:
 
         ' Builds the tag from the first box. For example, field "Column 2" with "Column 4" gives
         ' [Substitute: Column 2, Default: "Column 4"], and "Leave it blank" gives Default: "".
-        ' Doubled quotes put a literal quote in the tag.
+        ' A different second choice follows as the value used when the column that the first names
+        ' cannot be found: Default: "Column 4", "Customer". Doubled quotes put a literal quote in the tag.
         If cboSubstitution1.Text = "Leave it blank" Then
             m_myReplacement = "[Substitute: " & m_substitutionField & ", Default: """"]"
         ElseIf cboSubstitution1.Text = cboSubstitution2.Text Or cboSubstitution2.Text = "Leave it blank" Then
             m_myReplacement = "[Substitute: " & m_substitutionField & ", Default: """ & cboSubstitution1.Text & """]"
         Else
-            m_myReplacement = "[Substitute: " & m_substitutionField & ", Default: """ & cboSubstitution1.Text & """]"
+            m_myReplacement = "[Substitute: " & m_substitutionField & ", Default: """ & cboSubstitution1.Text & """, """ & cboSubstitution2.Text & """]"
         End If
 
         Me.Close()

@@ -40,18 +40,19 @@ Public Class DialogTests
         Return answer
     End Function
 
-    ' choice Nothing: the user closes the dialog without OK.
+    ' choice Nothing: the user closes the dialog without OK; second Nothing: the second box as it opens.
     <Theory>
-    <InlineData("Last Name", "[Substitute: First Name, Default: ""Last Name""]")>
-    <InlineData("Leave it blank", "[Substitute: First Name, Default: """"]")>
-    <InlineData(Nothing, Nothing)>
-    Public Sub Substitute_OffersTheOtherFieldsAndReturnsTheTag(ByVal choice As String, ByVal expected As String)
+    <InlineData("Last Name", Nothing, "[Substitute: First Name, Default: ""Last Name""]")>
+    <InlineData("Leave it blank", Nothing, "[Substitute: First Name, Default: """"]")>
+    <InlineData("Company Name", "Friend", "[Substitute: First Name, Default: ""Company Name"", ""Friend""]")>
+    <InlineData(Nothing, Nothing, Nothing)>
+    Public Sub Substitute_OffersTheOtherFieldsAndReturnsTheTag(ByVal choice As String, ByVal second As String, ByVal expected As String)
         Dim seen As String() = {}
         Using dialog As New frmSubstitute With {.SubstitutionField = "First Name"}
             Assert.Equal(expected, Drive(Of frmSubstitute, String)(Function() dialog.ShowIt(False),
                 Sub(d)
                     seen = {d.Text, d.lblDirections1.Text}.Concat(d.cboSubstitution1.Items.Cast(Of String)()).ToArray()
-                    If choice Is Nothing Then d.Close() Else d.cboSubstitution1.Text = choice : d.cmdOK.PerformClick()
+                    If choice Is Nothing Then d.Close() Else d.cboSubstitution1.Text = choice : d.cboSubstitution2.Text = If(second, d.cboSubstitution2.Text) : d.cmdOK.PerformClick()
                 End Sub))
         End Using
         Assert.Equal({"Insert First Name",
@@ -60,16 +61,17 @@ Public Class DialogTests
     End Sub
 
     <Theory>
-    <InlineData("Customer", "[Substitute: Column 2, Default: ""Customer""]")>
-    <InlineData("Leave it blank", "[Substitute: Column 2, Default: """"]")>
-    <InlineData(Nothing, Nothing)>
-    Public Sub SubstituteColumns_OffersTheOtherColumnsAndReturnsTheTag(ByVal choice As String, ByVal expected As String)
+    <InlineData("Customer", Nothing, "[Substitute: Column 2, Default: ""Customer""]")>
+    <InlineData("Leave it blank", Nothing, "[Substitute: Column 2, Default: """"]")>
+    <InlineData("Column 4", "Customer", "[Substitute: Column 2, Default: ""Column 4"", ""Customer""]")>
+    <InlineData(Nothing, Nothing, Nothing)>
+    Public Sub SubstituteColumns_OffersTheOtherColumnsAndReturnsTheTag(ByVal choice As String, ByVal second As String, ByVal expected As String)
         Dim seen As String() = {}
         Using dialog As New frmSubstituteColumns With {.SubstitutionField = "Column 2"}
             Assert.Equal(expected, Drive(Of frmSubstituteColumns, String)(Function() dialog.ShowIt(),
                 Sub(d)
                     seen = {d.Text, d.lblDirections1.Text}.Concat(d.cboSubstitution1.Items.Cast(Of String)()).ToArray()
-                    If choice Is Nothing Then d.Close() Else d.cboSubstitution1.Text = choice : d.cmdOK.PerformClick()
+                    If choice Is Nothing Then d.Close() Else d.cboSubstitution1.Text = choice : d.cboSubstitution2.Text = If(second, d.cboSubstitution2.Text) : d.cmdOK.PerformClick()
                 End Sub))
         End Using
         Assert.Equal({"Insert Column 2",

@@ -26,6 +26,11 @@ Public Class GlobalTests
             "and [Substitute: Title, Default: &quot;Sir&quot;][Substitute: Last Name, Default: """"]."
         Assert.Equal("Friend of your firm and Sir.", MyReplace(text, Fields("<Field name=""First Name""></Field>"), False))
         Assert.Equal("blank", MyReplace("[Substitute: Empty, Default: " & ChrW(8220) & "blank" & ChrW(8221) & "]", Fields("<Field name=""Empty""></Field>"), False))
+        ' A second value: the field that the default names, or else that value.
+        Dim chain As String = "[Substitute: First Name, Default: ""Company Name"", ""Friend""]"
+        Assert.Equal("Cy & Sons", MyReplace(chain, Fields("<Field name=""First Name""></Field><Field name=""Company Name"">Cy &amp; Sons</Field>"), True))
+        Assert.Equal("Friend", MyReplace(chain, Fields(""), True))
+        Assert.Equal("Ann", MyReplace(chain, Fields("<Field name=""First Name"">Ann</Field><Field name=""Company Name"">Lee</Field>"), True))
     End Sub
 
     <Fact>

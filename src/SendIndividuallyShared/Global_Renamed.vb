@@ -181,6 +181,8 @@ ErrorHandler:
         Dim foundKeyword As Boolean
         Dim subNode As System.Xml.XmlNode
         Dim substitution, keyvalue As String
+        Dim fallbackText As String
+        Dim defaultParts As String()
 
         mySubstitutionText = ""
         m_doNotSend = False
@@ -250,6 +252,14 @@ ErrorHandler:
 
             Else
                 defaultEndPos = InStr(defaultStartPos + 1, defaultText, """", CompareMethod.Text)
+            End If
+
+            ' A second quoted value, as in Default: "Company Name", "Friend", is used when the field that
+            ' the first names cannot be found.
+            defaultParts = Split(defaultText, """")
+            fallbackText = ""
+            If UBound(defaultParts) >= 4 Then
+                fallbackText = Trim(defaultParts(3))
             End If
 
             lineNo = 612
@@ -383,6 +393,14 @@ ErrorHandler:
 
             If (Trim(mySubstitutionText) = "") Then
                 mySubstitutionText = defaultText
+            End If
+
+            ' With a second value the default names a field: that field's value, or the second value.
+            If fallbackText <> "" And (Not foundKeyword Or Trim(keyvalue) = "") Then
+                mySubstitutionText = MyReplace("[Substitute: " & defaultText & ", Default: """ & fallbackText & """]", substitutionList, usingPlainText, mailItem)
+                If (m_doNotSend) Then
+                    Return ""
+                End If
             End If
 
             WriteToLog(
