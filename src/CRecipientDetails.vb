@@ -34,10 +34,9 @@ Public Class CRecipientDetails
     ''' False, with fields possibly only partly filled.
     ''' </summary>
     Public Function LoadDLMember(ByVal DLMember As RDOAddressEntry, ByVal myRDOSession As RDOSession) As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrorHandler
         Dim rdoDLID As String
         Dim rdoAddressEntry As RDOAddressEntry
-        Dim contact As RDOContactItem
 
         ' ID is read late-bound through CObj.
         rdoDLID = CObj(DLMember).ID
@@ -72,15 +71,12 @@ Public Class CRecipientDetails
             m_name = DLMember.Name
         Else
             m_SMTPAddress = DLMember.SMTPAddress
-
-            contact = Nothing
         End If
-        contact = Nothing
         rdoFolder = Nothing
         rdoAddressEntry = Nothing
-        ' Returning here keeps the success path out of the L0 handler.
+        ' Returning here keeps the success path out of the error handler.
         Return True
-L0:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, _
         "SendIndividually.CRecipientDetails.Load")
         Return (False)
@@ -88,11 +84,10 @@ L0:
 
 
     Public Function Load(ByVal recip As RDORecipient, ByVal myRDOSession As RDOSession, ByVal olApp As Outlook.Application) As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrorHandler
         Dim recipID As String
         Dim rdoAddressEntry As RDOAddressEntry
         Dim oAddressEntry As Redemption.AddressEntry
-        Dim contact As RDOContactItem
 
         recipID = recip.EntryID
         Dim locLine As Integer
@@ -138,7 +133,7 @@ L0:
                 ' The resumed error is cleared so it cannot surface after normal handling is
                 ' restored.
                 Err.Clear()
-                On Error GoTo L0
+                On Error GoTo ErrorHandler
             End If
         End If
         Dim rdoFolder As RDOFolder
@@ -187,7 +182,6 @@ L0:
             locLine = 46
             ' On a match, the address is the one the contact was found by.
             m_SMTPAddress = SMTPAddress
-            contact = Nothing
 
         End If
 
@@ -195,20 +189,19 @@ L0:
         ' reference.
         olApp = Nothing
         rdoFolder = Nothing
-        contact = Nothing
         rdoAddressEntry = Nothing
 
 
         Return True
 
-L0:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred at line " & locLine & ".  Reason: " & Err.Description, , _
         "SendIndividually.CRecipientDetails.Load")
         Return False
     End Function
 
     Private Function FindContact(ByVal SMTPAddress As String, ByVal myRDOSession As RDOSession, ByVal myRDOFolder As RDOFolder) As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrorHandler
         Dim bDifferent As Boolean
         Dim tmpRDOFolder As RDOFolder = Nothing
 
@@ -241,7 +234,7 @@ L0:
 
         End If
         Exit Function
-L0:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, , _
         "SendIndividually.CRecipients.FindContact")
         ' After an error, the value reached so far is returned.
@@ -249,7 +242,7 @@ L0:
     End Function
 
     Private Function FindContactInFolder(ByVal SMTPAddress As String, ByVal myRDOSession As RDOSession, ByVal myRDOFolder As RDOFolder) As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrorHandler
         Dim locLine As Integer
         locLine = 2
         Dim rdoItems As RDOItems
@@ -266,12 +259,7 @@ L0:
                 WriteToLog("FindContact", "Looking for contact with email '" & SMTPAddress & "'")
 
                 Dim dashstar As String
-                Dim retrieveField1 As String
-                Dim retrieve As String
                 dashstar = "* "
-                retrieveField1 = "Email1Address" & ", " & "Email2Address" & ", " & "Email3Address"
-
-                retrieve = dashstar & retrieveField1
                 FindContactInFolder = False
 
                 myRecordset = rdoItems.MAPITable
@@ -311,7 +299,7 @@ L0:
         rdoItems = Nothing
         Exit Function
 
-L0:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred at line " & locLine & ".  Reason: " & Err.Description, , _
         "SendIndividually.FindContact")
         Return FindContactInFolder
@@ -375,12 +363,12 @@ L0:
 
 
     Private Function GetRDOCurrentFolder(ByVal olApp As Outlook.Application, ByVal myRDOSession As RDOSession) As RDOFolder
-        On Error GoTo L0
+        On Error GoTo ErrorHandler
         Dim olExplorer As Outlook.Explorer
         Dim olCurrentFolder As Outlook.MAPIFolder
         Dim myRDOFolder As RDOFolder
 
-        ' With no active explorer, the next line fails into L0 and Nothing is returned.
+        ' With no active explorer, the next line fails into ErrorHandler and Nothing is returned.
         olExplorer = olApp.ActiveExplorer()
 
         olCurrentFolder = olExplorer.CurrentFolder
@@ -395,7 +383,7 @@ L0:
         olCurrentFolder = Nothing
         olExplorer = Nothing
         Return myRDOFolder
-L0:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, , _
             "SendIndividually.CRecipientsDetails.GetRDOCurrentFolder")
         Return (myRDOFolder)

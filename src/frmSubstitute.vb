@@ -25,7 +25,7 @@ Friend Class frmSubstitute
 
     Public Function ShowIt(ByRef usingWordAsEditor As Boolean) As String
 
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
 
         YSUtil_LoadLanguageStrings(m_langStrings, "SendIndividually")
 
@@ -84,14 +84,14 @@ Friend Class frmSubstitute
         Me.Close()
         Exit Function
 
-Error_Renamed:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SendIndividually.frmSubstitute.ShowIt")
 
     End Function
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
 
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
 
         If cboSubstitution1.Text = "Leave it blank" Then
             ' """" inside a literal yields one quote, so this gives Default: "".
@@ -109,7 +109,7 @@ Error_Renamed:
         Me.Close()
         Exit Sub
 
-Error_Renamed:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SendIndividually.frmSustitute.ShowIt")
 
     End Sub
@@ -126,13 +126,13 @@ Error_Renamed:
 
     Private Sub frmSubstitute_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
 
         YSUtil_SetTheme(Me)
 
         Exit Sub
 
-Error_Renamed:
+ErrorHandler:
         MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SendIndividually.frmSubstitute_Load")
     End Sub
 

@@ -31,11 +31,7 @@ Friend Class frmSubstituteColumns
 
         SetControlsWithLocalStrings()
 
-        Dim sCaption As String
-
-        sCaption = Me.Text
-
-        Me.Text = sCaption & " " & m_substitutionField
+        Me.Text &= " " & m_substitutionField
 
         ' Replaces every occurrence of the placeholder, starting at the first character and
         ' ignoring case.
