@@ -33,7 +33,7 @@ Friend Class CState
     ''' Releases the template's COM object before dropping the references, because once the
     ''' field is Nothing the object can no longer be reached to release it.
     ''' </summary>
-    Private Sub Class_Terminate_Renamed()
+    Private Sub Class_Terminate()
 
         YSUtil_DestroyComObject(m_myOriginalMail)
         m_recipientsList = Nothing
@@ -366,7 +366,7 @@ ErrHandler:
 
         lineNo = 12
 
-        Dim myOutlookApp As Outlook.Application = SendIndividuallyShared.Global_Renamed.m_engine.olApp
+        Dim myOutlookApp As Outlook.Application = SendIndividuallyShared.Globals.m_engine.olApp
 
         ' A template of an earlier load is released before it is replaced.
         YSUtil_DestroyComObject(m_myOriginalMail)

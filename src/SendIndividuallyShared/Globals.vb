@@ -3,7 +3,7 @@ Option Compare Text
 Imports ElnetoShared
 
 Namespace SendIndividuallyShared
-Public Module Global_Renamed
+Public Module Globals
     ' Common startup variables
     ' This add-in's ID
     Public Const m_addInId As Integer = 38
