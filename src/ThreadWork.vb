@@ -1,12 +1,10 @@
 Imports System.Threading
 Imports ElnetoShared
 Imports ElnetoShared.CYSUtil
-Imports ElnetoShared.CLog
 Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports SendIndividually.SendIndividuallyShared
 Imports System.Xml
 Imports System.IO
-Imports System.Double
 Imports System.Text
 Imports System.ComponentModel
 Imports Redemption
@@ -23,10 +21,10 @@ Module ThreadWork
         Dim sendOK As Boolean
         Dim recipientNode As XmlNode
         On Error GoTo ErrorHandler
-        ' baseLen is a step marker shown as the "line" in the error box, not a length. Values such
-        ' as 12 and 14 occur more than once, so a reported number can point to more than one step.
-        Dim baseLen As Int32 = 2
-        baseLen = 4
+        ' lineNo is a step marker shown as the "line" in the error box. Values such as 12 and 14
+        ' occur more than once, so a reported number can point to more than one step.
+        Dim lineNo As Int32 = 2
+        lineNo = 4
         Dim uiState As CUIState
         Dim keepOnProcessing As Boolean
 
@@ -42,7 +40,7 @@ Module ThreadWork
             End If
 
         Else
-            baseLen = 6
+            lineNo = 6
             If Not m_state.IsLoaded Then
                 If Not m_state.Load Then
                     m_state = Nothing
@@ -68,7 +66,7 @@ Module ThreadWork
 
             End If
 
-            baseLen = 8
+            lineNo = 8
             If m_state.SendState = "Cancelled" Then
                 WriteToReport("Cancellation requested by user, exiting")
                 keepOnProcessing = False
@@ -76,7 +74,7 @@ Module ThreadWork
 
             End If
 
-            baseLen = 10
+            lineNo = 10
             If m_state.SendState = "Paused" Then
                 WriteToReport("Pause requested by user, exiting")
                 keepOnProcessing = False
@@ -84,7 +82,7 @@ Module ThreadWork
 
             End If
 
-            baseLen = 12
+            lineNo = 12
             If m_state.SendState = "Suspended" Then
                 WriteToReport("Pause requested by Outlook shutdown, exiting")
                 keepOnProcessing = False
@@ -92,7 +90,7 @@ Module ThreadWork
 
             End If
 
-            baseLen = 14
+            lineNo = 14
             If m_state.SendState = "Idle" Then
                 WriteToReport("Reset requested by user, exiting")
                 keepOnProcessing = False
@@ -100,7 +98,7 @@ Module ThreadWork
 
             End If
 
-            baseLen = 16
+            lineNo = 16
             If m_state.recipientsList.Count = 0 Then
                 WriteToReport("No recipients specified")
                 keepOnProcessing = False
@@ -110,7 +108,7 @@ Module ThreadWork
 
             If (keepOnProcessing = True) Then
 
-                baseLen = 12
+                lineNo = 12
                 ' Index 0 marks a new campaign. A resumed run starts above 0 and writes no header.
                 If (m_state.RecipientIndex = 0) Then
                     WriteToReport("*** Starting New Campaign ***")
@@ -119,7 +117,7 @@ Module ThreadWork
 
                 End If
 
-                baseLen = 14
+                lineNo = 14
                 uiState = New CUIState
                 If m_state.RecipientIndex >= 0 Then
                     If (Not m_state.recipientsList Is Nothing) Then
@@ -135,14 +133,14 @@ Module ThreadWork
                     End If
                 End If
 
-                baseLen = 19
+                lineNo = 19
                 recipientNode = m_state.recipientsList(m_state.RecipientIndex)
                 sendOK = SendToOneRecipient(recipientNode, uiState)
                 recipientNode = Nothing
 
 
                 If (m_state.RecipientIndex = (m_state.recipientsList.Count() - 1)) Then
-                    baseLen = 20
+                    lineNo = 20
                     WriteToReport("Finished at " + CStr(Now))
                     WriteToLog("Timer", "Finished campaign")
                     SaveSetting(m_appTitle, "SendIndividually", "RecipientIndex", CStr(-1))
@@ -172,7 +170,7 @@ Module ThreadWork
 
 ErrorHandler:
         ' Any error ends the whole run here. The loop does not continue with the next recipient.
-        YSUtil_MsgBox("Error occurred at line " + CStr(baseLen) + ".  Reason: " + Err.Description, MsgBoxStyle.OkOnly, My.Application.Info.AssemblyName + "." + "Timer")
+        YSUtil_MsgBox("Error occurred at line " + CStr(lineNo) + ".  Reason: " + Err.Description, MsgBoxStyle.OkOnly, My.Application.Info.AssemblyName + "." + "Timer")
 
         Return
 
@@ -231,7 +229,7 @@ ErrorHandler:
         Dim showReport As Integer
 
         On Error GoTo ErrorHandler
-        Dim baseLen As Int32 = 2
+        Dim lineNo As Int32 = 2
 
         ' Each recipient works on a fresh copy of the original, so field replacements never build
         ' up in the template.
@@ -248,33 +246,33 @@ ErrorHandler:
         WriteToLog(THIS_FUNC, "myMailItem.Subject: " + myMailItem.Subject)
 
         If (myMailItem.MessageClass = "IPM.Appointment") Then
-            baseLen = 4
+            lineNo = 4
             myMailItem.SendAsICal = False
         End If
 
-        baseLen = 6
+        lineNo = 6
 
         WriteToLog(THIS_FUNC, "myRDOMailCopy.EmailFormat: " + m_state.emailFormat)
         If (m_state.emailFormat = "HTML") Then
             myMailItem.HTMLBody = m_state.myOriginalMail.HTMLBody
         End If
 
-        baseLen = 8
+        lineNo = 8
 
         ' An address entry looked up from the ID is preferred. The raw entry ID is used only when
         ' the lookup returns Nothing.
         If (m_state.ItemSenderEntryId <> "") Then
-            baseLen = 10
+            lineNo = 10
             Dim mySenderAddressEntry As Outlook.AddressEntry
 
             mySenderAddressEntry = m_state.myRDOSession.GetAddressEntryFromID(m_state.ItemSenderEntryId)
 
             If (Not mySenderAddressEntry Is Nothing) Then
-                baseLen = 12
+                lineNo = 12
                 myMailItem.Sender = mySenderAddressEntry
                 WriteToLog(THIS_FUNC, "Sender Address Entry: " & mySenderAddressEntry.SMTPAddress)
             Else
-                baseLen = 14
+                lineNo = 14
                 myMailItem.SenderEntryID = m_state.ItemSenderEntryId
                 WriteToLog(THIS_FUNC, "Sender Entry Id: " & myMailItem.SenderEntryId)
             End If
@@ -282,14 +280,14 @@ ErrorHandler:
 
         End If
 
-        baseLen = 16
+        lineNo = 16
 
         If (m_state.ItemSenderEmailAddress <> "") Then
-            baseLen = 18
+            lineNo = 18
 
             WriteToLog(THIS_FUNC, "User requested setting sending account to " + m_state.ItemSenderEmailAddress)
 
-            baseLen = 20
+            lineNo = 20
             ' If no account matches, SendUsingAccount is left as it was on the copy.
             sendFromAccount = FetchAccount(m_state.ItemSenderEmailAddress)
 
@@ -301,31 +299,31 @@ ErrorHandler:
 
 
         End If
-        baseLen = 22
+        lineNo = 22
         ' The recipient node must carry an "address" attribute. GetNamedItem returns Nothing
         ' without one, and reading InnerText then raises an error into ErrorHandler.
         sendToAddress = Trim(recipient.Attributes.GetNamedItem("address").InnerText)
 
         If (sendToAddress <> "") Then
-            baseLen = 24
+            lineNo = 24
             recipientAddress = myMailItem.Recipients.Add(sendToAddress)
 
-            baseLen = 26
+            lineNo = 26
             bccAddress = m_state.ItemBCCAddress
             WriteToLog(THIS_FUNC, "BCCAddress: " + bccAddress)
             If (bccAddress <> "") Then
                 myMailItem.BCC = bccAddress
             End If
 
-            baseLen = 28
+            lineNo = 28
             uiState.lblEmailingValue = sendToAddress
             m_backgroundProcessCopy.ReportProgress(uiState.percentComplete, uiState)
 
-            baseLen = 30
+            lineNo = 30
             recipientAttributes = recipient.ChildNodes
 
 
-            baseLen = 32
+            lineNo = 32
             subjectWithFieldsReplaced = MyReplace(myMailItem.Subject, recipientAttributes, True, Nothing)
             ' An empty result keeps the current subject, so a replacement can never blank the
             ' subject. The same rule applies to each body format below.
@@ -333,13 +331,13 @@ ErrorHandler:
                 myMailItem.Subject = subjectWithFieldsReplaced
             End If
 
-            baseLen = 34
+            lineNo = 34
             If (m_state.emailFormat = "HTML") Then
 
                 bodyWithFieldsReplaced = MyReplace(myMailItem.HTMLBody, recipientAttributes, False, myMailItem)
 
                 If (bodyWithFieldsReplaced <> "") Then
-                    baseLen = 36
+                    lineNo = 36
                     myMailItem.HTMLBody = bodyWithFieldsReplaced  'Flush out picts that may have been previously applied
                     On Error Resume Next
                     myMailItem.Save()
@@ -351,7 +349,7 @@ ErrorHandler:
                 End If
             ElseIf (m_state.emailFormat = "RTF") Then
 
-                baseLen = 38
+                lineNo = 38
 
                 ' ASCII decoding turns every byte above 127 into '?', so only RTF whose text is
                 ' escaped down to plain ASCII survives this round trip unchanged.
@@ -364,7 +362,7 @@ ErrorHandler:
                 End If
             ElseIf (m_state.emailFormat = "TEXT") Then
 
-                baseLen = 40
+                lineNo = 40
 
                 bodyWithFieldsReplaced = MyReplace(myMailItem.Body, recipientAttributes, True, myMailItem)
                 If (bodyWithFieldsReplaced <> "") Then
@@ -376,7 +374,7 @@ ErrorHandler:
 
             End If
 
-            baseLen = 42
+            lineNo = 42
             ' Save failures are ignored so the send is still attempted with the in-memory changes.
             On Error Resume Next
             myMailItem.Save()
@@ -391,7 +389,7 @@ ErrorHandler:
                 WriteToReport("Skipped " + sendToAddress + " due to missing field")
                 validSend = False
             Else
-                baseLen = 44
+                lineNo = 44
                 validSend = PrepareAndSend(myMailItem)
 
             End If
@@ -414,7 +412,7 @@ ErrorHandler:
 
         End If
 
-        baseLen = 46
+        lineNo = 46
         If (m_state.SendState = "Cancelled") Then
             WriteToReport("Cancellation requested, exiting")
         End If
@@ -431,7 +429,7 @@ ErrorHandler:
         Exit Function
 ErrorHandler:
 
-        YSUtil_MsgBox("Error occurred at line " + CStr(baseLen) + ".  Reason: " + Err.Description, _
+        YSUtil_MsgBox("Error occurred at line " + CStr(lineNo) + ".  Reason: " + Err.Description, _
            MsgBoxStyle.OkOnly, My.Application.Info.AssemblyName + "." + THIS_FUNC)
         YSUtil_DestroyComObject(myMailItem)
 
@@ -496,7 +494,7 @@ ErrorHandler:
         Dim defaultMailAccounts As RDOAccountOrderList
         Dim defaultAccount As RDOAccount
         Dim strValue As String
-        Dim baselen As Int32 = 2
+        Dim lineNo As Int32 = 2
 
         FetchDefaultAccountName = ""
 
@@ -507,15 +505,15 @@ ErrorHandler:
         If Left(strValue, 1) <> "9" Then
             myAccounts = myRDOSession.Accounts
 
-            baselen = 12
+            lineNo = 12
             defaultMailAccounts = myAccounts.GetOrder(rdoAccountCategory.acMail)
 
-            baselen = 14
+            lineNo = 14
             ' This is the first entry in the mail account order. An empty order list raises an
             ' error into ErrorHandler, leaving "".
             defaultAccount = defaultMailAccounts.Item(1)
 
-            baselen = 16
+            lineNo = 16
             FetchDefaultAccountName = defaultAccount.Name
 
             defaultAccount = Nothing
@@ -528,7 +526,7 @@ ErrorHandler:
         Exit Function
 ErrorHandler:
 
-        YSUtil_MsgBox("Error occurred at line " + CStr(baselen) + ".  Reason: " + Err.Description, _
+        YSUtil_MsgBox("Error occurred at line " + CStr(lineNo) + ".  Reason: " + Err.Description, _
                MsgBoxStyle.OkOnly, THIS_FUNC)
 
     End Function
