@@ -9,21 +9,21 @@ Public Class frmBackgroundProgress
     ''' </summary>
     Public Function Command(ByRef internalCommand As Integer) As Boolean
         ' Commands sent from Outlook
-        If internalCommand = 1 Then
+        If internalCommand = SendIndividuallyShared.m_cmdInternalShow Then
             WriteToLog("OutlookMessage", "Show cmd from Outlook")
             Show()
-        ElseIf internalCommand = 2 Then
+        ElseIf internalCommand = SendIndividuallyShared.m_cmdInternalPause Then
             WriteToLog("OutlookMessage", "Suspend cmd from Outlook")
             ' Only the saved setting changes here. The worker gets no CancelAsync and the buttons
             ' stay as they are.
             SaveSetting(m_appTitle, "SendIndividually", "SendState", "Suspended")
-        ElseIf internalCommand = 3 Then
+        ElseIf internalCommand = SendIndividuallyShared.m_cmdInternalResume Then
             WriteToLog("OutlookMessage", "Resuming cmd from Outlook")
             ' This goes through the Resume handler, so if the worker is still busy, the error box is
             ' shown.
             Show()
             cmdResume_Click(cmdResume, New System.EventArgs())
-        ElseIf internalCommand = 4 Then
+        ElseIf internalCommand = SendIndividuallyShared.m_cmdInternalHalt Then
             WriteToLog("OutlookMessage", "Halt cmd from Outlook")
             cmdCancel_Click(cmdCancel, New System.EventArgs())
         End If
@@ -133,11 +133,10 @@ PROC_ERR:
 	End Sub
 
 
-	Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+	Private Sub frmBackgroundProgress_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		On Error GoTo PROC_ERR
 
 		Dim state As String
-        Dim ignore As Boolean
 
 		YSUtil_SetTheme(Me)
         WriteToLog("FormLoad", "Loading BackgroundSend")
@@ -145,16 +144,14 @@ PROC_ERR:
         ' are cleared and the labels keep their designer values.
         If m_state Is Nothing Then
             m_state = New CState()
-            ignore = m_state.Initialize()
-            If Not ignore Then
+            If Not m_state.Initialize() Then
                 m_state = Nothing
                 m_backgroundProcess = Nothing
                 m_backgroundProcessCopy = Nothing
                 Exit Sub
             End If
 
-            ignore = m_state.Load()
-            If Not ignore Then
+            If Not m_state.Load() Then
                 m_state = Nothing
                 m_backgroundProcess = Nothing
                 m_backgroundProcessCopy = Nothing
