@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 7-9: CRecipientDetails over a fresh stand-in profile of its own per test (same name "Outlook", so it
+''' CRecipientDetails over a fresh stand-in profile of its own per test (same name "Outlook", so it
 ''' replaces the last one and never leaves a stale default behind). The address book entry has values of its
 ''' own, so each assertion shows whether a field came from the entry or from the contact.
 ''' </summary>
